@@ -169,12 +169,14 @@ Friend Class SHRUtenti
 
 
     ''' <summary>
-    ''' A Nothing argument is ignored. After ReleaseComObject the caller must not use the object
-    ''' again.
+    ''' A Nothing argument is ignored, and so is an object that is not a COM object. After
+    ''' ReleaseComObject the caller must not use the object again.
     ''' </summary>
     Private Shared Sub _UtentiDispose(ByVal objUtentiInterface As Object)
         If objUtentiInterface Is Nothing Then Exit Sub
-        Marshal.ReleaseComObject(objUtentiInterface)
+        If Marshal.IsComObject(objUtentiInterface) = True Then
+            Marshal.ReleaseComObject(objUtentiInterface)
+        End If
         objUtentiInterface = Nothing
     End Sub '[Sub UtentiDispose]
 
