@@ -21,7 +21,7 @@ Module DriveDiProva
     ''' Copia nuova del drive di prova con il nome dato; restituisce la sua cartella
     ''' </summary>
     Public Function NuovoDrive(ByVal strNome As String) As String
-        Dim strDrive As String = Path.Combine(Path.GetTempPath, "sdimport-tests", strNome)
+        Dim strDrive As String = Path.Combine(CartellaRepository, "tests", "bin", "drive", strNome)
         Dim objInfo As New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}""", Path.Combine(CartellaRepository, "stubs", "newdrive.sh"), strDrive))
         objInfo.UseShellExecute = False
         objInfo.RedirectStandardError = True
