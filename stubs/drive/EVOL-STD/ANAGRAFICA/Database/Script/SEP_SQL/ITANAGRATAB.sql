@@ -1,0 +1,4 @@
+-- Anagrafica, ITANAGRATAB: parametri e passi di aggiornamento registrati dal componente
+CREATE TABLE A900Parametri (PK_Parametro VARCHAR(50) NOT NULL PRIMARY KEY, A900_Valore VARCHAR(255) NULL);
+GO
+CREATE TABLE A990Aggiornamenti (PK_NumId INT NOT NULL AUTO_INCREMENT PRIMARY KEY, A990_Versione VARCHAR(20) NOT NULL, A990_SiglaUtente VARCHAR(20) NOT NULL, A990_Data DATETIME NOT NULL);

@@ -1,0 +1,1 @@
+INSERT INTO A900Parametri (PK_Parametro, A900_Valore) VALUES ('CODICE_AUTOMATICO', '1');

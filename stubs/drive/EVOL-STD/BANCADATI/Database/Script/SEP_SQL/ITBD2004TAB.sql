@@ -1,0 +1,3 @@
+-- Banca Dati, ITBD2004TAB: comuni
+CREATE TABLE B001Comuni (PK_CodCatastale VARCHAR(4) NOT NULL PRIMARY KEY, B001_Descrizione VARCHAR(100) NOT NULL);
+INSERT INTO B001Comuni (PK_CodCatastale, B001_Descrizione) VALUES ('H501', 'ROMA'), ('F205', 'MILANO');

@@ -1,0 +1,1 @@
+INSERT INTO B001Comuni (PK_CodCatastale, B001_Descrizione) VALUES ('L219', 'TORINO');
