@@ -2,10 +2,8 @@
 # Installa e avvia ciò che servono i test e l'esempio: Mono, MariaDB (al posto di SQL Server,
 # con l'utente del DbConfig.xml del drive) e Xvfb (al posto di un desktop, display :99).
 set -e
-if ! command -v mono >/dev/null || ! command -v mariadbd >/dev/null || ! command -v Xvfb >/dev/null; then
-  apt-get update
-  DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete mariadb-server xvfb
-fi
+apt-get update
+DEBIAN_FRONTEND=noninteractive apt-get install -y mono-complete mariadb-server xvfb
 if ! mariadb-admin ping >/dev/null 2>&1; then
   service mariadb start || (mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld && (mariadbd-safe >/dev/null 2>&1 &) && sleep 5)
 fi
