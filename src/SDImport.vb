@@ -430,14 +430,19 @@ Public Class SDImport
                 Try
                     objComandi.ExecuteScript(arrInfoScript, True)
                 Catch ex As Exception
-                    ' On failure CancellaDatabase drops every existing database listed in the
-                    ' XML of each installed procedure. This includes procedures created
-                    ' earlier in this loop and databases that existed before this call. Its
-                    ' own result is discarded, and the loop goes on with the next procedure.
+                    ' On failure only the databases of this procedure, just created above, are
+                    ' dropped; those of the other procedures stay, and the loop stops here.
                     objResult.Esito = False
                     objResult.LogEsito.AddRange(GestoreEccezioni.DettaglioEccezione(ex).Split(vbCrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries))
                     ' concludo eliminando i database appena creati
-                    CancellaDatabase()
+                    For Each objS550Row In dsencoScript.S550ElencoDatabase
+                        Try
+                            AcdaDataBase.DropDataBase(objS550Row.PK_NomeDb.ToUpper)
+                        Catch exDrop As Exception
+                            objResult.LogEsito.AddRange(GestoreEccezioni.DettaglioEccezione(exDrop).Split(vbCrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries))
+                        End Try
+                    Next
+                    Exit For
                 End Try
 
             End If
@@ -740,17 +745,25 @@ Public Class SDImport
                         objResult.Esito = False
                         objResult.LogEsito.AddRange(GestoreEccezioni.DettaglioEccezione(ex).Split(vbCrLf.ToCharArray, StringSplitOptions.RemoveEmptyEntries))
 
-                        trans.Rollback()
-                        trans.Dispose()
+                        ' trans is Nothing, or the committed one of the last step, when the
+                        ' connection did not open; its Connection is Nothing once committed.
+                        If trans IsNot Nothing AndAlso trans.Connection IsNot Nothing Then
+                            trans.Rollback()
+                        End If
+                        If trans IsNot Nothing Then
+                            trans.Dispose()
+                        End If
                         trans = Nothing
                         ' A failure while writing the final version also stops the procedure
                         ' loop.
                         Exit For
                     Finally
-                        If conn.State <> ConnectionState.Closed Then
-                            conn.Close()
+                        If conn IsNot Nothing Then
+                            If conn.State <> ConnectionState.Closed Then
+                                conn.Close()
+                            End If
+                            conn.Dispose()
                         End If
-                        conn.Dispose()
                         conn = Nothing
                     End Try
 

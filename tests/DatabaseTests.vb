@@ -77,6 +77,24 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub CreaDatabase_UnoScriptCheFallisceEliminaSoloIDatabaseDellaProcedura()
+        Dim objSDImport As SDImport = _NuovoSDImportSenzaDatabase()
+        Assert.True(objSDImport.CreaDatabase().Esito)
+        For Each strDb As String In {"ITIMMOBILITAB", "ITIMMOBILIARC", "ITIMMOBILITMP"}
+            AcdaDataBase.DropDataBase(strDb)
+        Next
+        File.WriteAllText(Path.Combine(objSDImport.DriveProcedure, "EVOL-STD", "IMMOBILI", "Database", "Script", "SEP_SQL", "ITIMMOBILIARC.sql"), "CREATE TABLE A001Rotta (")
+
+        Dim objResult As RisultatoOperazione = objSDImport.CreaDatabase()
+
+        Assert.False(objResult.Esito)
+        Assert.Contains("syntax", _Log(objResult))
+        ' I database di Anagrafica e BancaDati, che c'erano già, restano con i loro dati
+        Assert.Equal({"ITANAGRATAB", "ITANAGRAARC", "ITBD2004TAB"}, _Esistenti)
+        Assert.Equal({"ANAG 1.0.0 ITAL"}, _Versioning("ITANAGRAARC"))
+    End Sub
+
+    <Fact>
     Public Sub CancellaDatabase_EliminaIDatabaseEsistentiDelleProcedure()
         Dim objSDImport As SDImport = _NuovoSDImportSenzaDatabase()
         Assert.True(objSDImport.CreaDatabase().Esito)
