@@ -416,11 +416,9 @@ Friend Class dsConv
                     ByVal A001_Attivo As Boolean,  _
                     ByVal A001_NumArchivio As String,  _
                     ByVal A001_PathPrg As String,  _
-                    ByVal A001_CodiceFornitura As String,  _
-                    A001_InSolaLettura As Boolean,  _
-                    A001_ImportaInTuttOK As Boolean) As A001ParametriConvRow
+                    ByVal A001_CodiceFornitura As String) As A001ParametriConvRow
             Dim rowA001ParametriConvRow As A001ParametriConvRow = CType(Me.NewRow,A001ParametriConvRow)
-            Dim columnValuesArray() As Object = New Object() {PK_NameConv, A001_Selezionato, A001_Descrizione, A001_Exe, A001_NameServer, A001_FileTelematico, A001_Attivo, A001_NumArchivio, A001_PathPrg, A001_CodiceFornitura, A001_InSolaLettura, A001_ImportaInTuttOK}
+            Dim columnValuesArray() As Object = New Object() {PK_NameConv, A001_Selezionato, A001_Descrizione, A001_Exe, A001_NameServer, A001_FileTelematico, A001_Attivo, A001_NumArchivio, A001_PathPrg, A001_CodiceFornitura}
             rowA001ParametriConvRow.ItemArray = columnValuesArray
             Me.Rows.Add(rowA001ParametriConvRow)
             Return rowA001ParametriConvRow
