@@ -46,6 +46,7 @@ Friend Class SHRUtenti
         Catch ex As Exception
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllPrograms", ex.Message))
+            _UtentiDispose(objUtentiInterface)
             Return OldStack
         End Try
 
@@ -54,6 +55,7 @@ Friend Class SHRUtenti
         If itemAllProc Is Nothing Then
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllPrograms", objUtentiInterface.LastError))
+            _UtentiDispose(objUtentiInterface)
             Return OldStack
         Else
 
@@ -119,6 +121,7 @@ Friend Class SHRUtenti
         Catch ex As Exception
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllUsers", ex.Message))
+            _UtentiDispose(objUtentiInterface)
             Return UtentiAttivi
         End Try
 
@@ -126,6 +129,7 @@ Friend Class SHRUtenti
         If Utenti Is Nothing Then
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllUsers", objUtentiInterface.LastError))
+            _UtentiDispose(objUtentiInterface)
             Return UtentiAttivi
         Else
             UtentiAttivi = New Generic.Dictionary(Of String, List(Of String))
