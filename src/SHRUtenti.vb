@@ -25,7 +25,7 @@ Friend Class SHRUtenti
 
         ' Stays Nothing on every failure path, so callers must tell Nothing (error, details in
         ' objResult) apart from an empty list (no program passed the filters).
-        Dim OldStack As List(Of Pres_Utenti.Program) = Nothing
+        Dim Programmi As List(Of Pres_Utenti.Program) = Nothing
         Dim itemAllProc As Object
         Dim itemProc As Object = Nothing
         Dim objUtentiInterface As Object = Nothing
@@ -38,7 +38,7 @@ Friend Class SHRUtenti
         ' is released here too.
         If (blnUtentiInitOK = False OrElse objUtentiInterface Is Nothing) Then
             _UtentiDispose(objUtentiInterface)
-            Return OldStack
+            Return Programmi
         End If
 
         Try
@@ -47,7 +47,7 @@ Friend Class SHRUtenti
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllPrograms", ex.Message))
             _UtentiDispose(objUtentiInterface)
-            Return OldStack
+            Return Programmi
         End Try
 
         ' A Nothing result without an exception means the component failed, and its reason is
@@ -56,10 +56,10 @@ Friend Class SHRUtenti
             objResult.Esito = False
             objResult.LogEsito.Add(_LeggiRisorsa("ErrChiamata", "GestioneUtenti.Interface.GetAllPrograms", objUtentiInterface.LastError))
             _UtentiDispose(objUtentiInterface)
-            Return OldStack
+            Return Programmi
         Else
 
-            OldStack = New List(Of Its.Framework.Base.Pres_Utenti.Program)
+            Programmi = New List(Of Its.Framework.Base.Pres_Utenti.Program)
 
             For Each itemProc In itemAllProc
 
@@ -72,7 +72,7 @@ Friend Class SHRUtenti
                     ' because Contains is always False.
                     If (colKeyProgramFilter Is Nothing OrElse _
                         (colKeyProgramFilter IsNot Nothing AndAlso colKeyProgramFilter.Contains(itemProc.Key) = True)) Then
-                        OldStack.Add(_GetProgram(itemProc))
+                        Programmi.Add(_GetProgram(itemProc))
                     End If
 
                 End If
@@ -86,7 +86,7 @@ Friend Class SHRUtenti
             ' managed Program.
             _UtentiDispose(objUtentiInterface)
 
-            Return OldStack
+            Return Programmi
 
         End If
 
@@ -204,7 +204,6 @@ Friend Class SHRUtenti
         Dim strUtentiPath As String = ""
 
         Const strAppPassword As String = "APP_PASSWORD_PLACEHOLDER"
-        Dim Par() As Object
         Try
             'Here we create the wrapper to the database
             objUtentiInterface = CreateObject("GestioneUtenti.Interface")
@@ -226,8 +225,6 @@ Friend Class SHRUtenti
         End If
 
         '2007-9-12 It is essential the password, otherwise it will read the OLD database and will be harder to migrate.
-        Par = New Object() {strUtentiPath, strAppPassword}
-
         ' Initialize receives the EVOL-STD folder, not the mdb path checked above.
         If (Not objUtentiInterface.Initialize(strUtentiPath, strAppPassword)) Then
             objResult.Esito = False
