@@ -103,7 +103,6 @@ Public Class SDImport
             Its.Framework.Base.Serv_DefBase.DbConfig.LoadDbSetting(Its.Framework.Base.Serv_DefBase.DbConfig.CreateDbConfig(Serv_Utility.ProcedureNET.IdItalMenu, strFolderConnectionString, objds, True))
 
             ' Carica le configurazioni da DbSetting
-            _objDbConfig = New DbConfig
             _objDbConfig = Its.Framework.Base.Serv_DefBase.DbConfig.ReadDbSetting
 
             ' Every other method works on separate databases such as ITANAGRATAB, ITBD2004TAB,
@@ -664,22 +663,22 @@ Public Class SDImport
                             Dim arrInfoScript As New List(Of InfoExecuteScript)
 
                             Try
-                                Dim dsencoScript740 As New dsElencoScript
+                                Dim dsencoScriptVersione As New dsElencoScript
                                 ' Each step has its own script list named key_version.xml. Its
                                 ' scripts are read from the step's S554_CartellaUpdate
                                 ' subfolder.
-                                dsencoScript740.ReadXml(String.Format("{0}\{1}_{2}.xml", strPathXmlScript, objProgram.Key, objS554Row.S554_Versione))
+                                dsencoScriptVersione.ReadXml(String.Format("{0}\{1}_{2}.xml", strPathXmlScript, objProgram.Key, objS554Row.S554_Versione))
 
                                 '
                                 ' STEP 2: Carico gli script del DB di AGGIORNAMENTO se è successiva alla versione corrente
-                                For Each objS551Row As dsElencoScript.S551ElencoScriptRow In dsencoScript740.S551ElencoScript.Select("", dsencoScript740.S551ElencoScript.PK_OrdAggiornamentoColumn.ColumnName)
+                                For Each objS551Row As dsElencoScript.S551ElencoScriptRow In dsencoScriptVersione.S551ElencoScript.Select("", dsencoScriptVersione.S551ElencoScript.PK_OrdAggiornamentoColumn.ColumnName)
                                     arrInfoScript.Add(New InfoExecuteScript(objS551Row.PK_NomeDb, New StreamReader(String.Format("{0}{1}\{2}", strPath, objS554Row.S554_CartellaUpdate, objS551Row.S551_NomeScript), System.Text.Encoding.Default), objProgram.Key))
                                 Next
 
                                 objComandi.ExecuteScript(conn, trans, arrInfoScript)
 
                                 Dim objS553ComponentiApplicativoRow As dsElencoScript.S553ComponentiApplicativoRow = Nothing
-                                For Each objS553ComponentiApplicativoRow In dsencoScript740.S553ComponentiApplicativo
+                                For Each objS553ComponentiApplicativoRow In dsencoScriptVersione.S553ComponentiApplicativo
                                     ' Aggiorno tutti gli assembly in modo controllato
                                     Dim objAppDomain As New GestioneAppDomain()
                                     ' The open connection and transaction are passed to each
@@ -1327,7 +1326,6 @@ Public Class SDImport
         Dim intPosizione As Integer = 0
         Dim strTestoErrore As String = strErrore
         Dim strDelimiter As String = "-"
-        intPosizione = 0
         intPosizione = strErrore.LastIndexOf(strDelimiter)
         If intPosizione > -1 Then
             strTestoErrore = strErrore.Substring(intPosizione + strDelimiter.Length).Trim
@@ -1658,8 +1656,7 @@ Public Class SDImport
                     ' Eseguo la chiamata al server della procedura contenuto nella cartella
                     ' Evol/GestImport..
                     Dim strPathItsCeSrv As String = String.Format("{0}\EVOL-STD\Evol\GestImport{1}", Me.DriveProcedure, objRowParamConv.A001_Exe)
-                    Dim strFileExec As String = ""
-                    strFileExec = ImportTel.RunServer_Exe(objResult, strPathItsCeSrv, objRowParamConv.A001_NameServer, "", objRowParamConv.A001_NumArchivio, objRowParamConv.A001_PathPrg, strPathAnagrafica, "", aobjCodFis)
+                    ImportTel.RunServer_Exe(objResult, strPathItsCeSrv, objRowParamConv.A001_NameServer, "", objRowParamConv.A001_NumArchivio, objRowParamConv.A001_PathPrg, strPathAnagrafica, "", aobjCodFis)
             End Select
         Next
 
@@ -1850,9 +1847,7 @@ Public Class SDImport
         Dim objResult As New RisultatoOperazioneUtentiAttivi()
         objResult.Esito = True
 
-        Dim hashUtentiAttivi As Dictionary(Of String, List(Of String)) = Nothing
-        hashUtentiAttivi = SHRUtenti.UtentiGetAllProgramsActive(objResult, Me.DriveProcedure)
-        objResult.UtentiAttivi = hashUtentiAttivi
+        objResult.UtentiAttivi = SHRUtenti.UtentiGetAllProgramsActive(objResult, Me.DriveProcedure)
         Return objResult
     End Function
 
@@ -1922,13 +1917,11 @@ Public Class SDImport
     End Sub
 
     Private Function _StringToStreamReader(ByVal strStringa As String) As System.IO.StreamReader
-        Dim objStreamReaderResult As System.IO.StreamReader = Nothing
         Dim encodAsciiEncoding As New System.Text.ASCIIEncoding
 
         ' The text is encoded as ASCII, so non-ASCII characters become "?". It is read back
         ' with Encoding.Default, which agrees with ASCII in that range.
-        objStreamReaderResult = New System.IO.StreamReader(New System.IO.MemoryStream(encodAsciiEncoding.GetBytes(strStringa)), System.Text.Encoding.Default)
-        Return objStreamReaderResult
+        Return New System.IO.StreamReader(New System.IO.MemoryStream(encodAsciiEncoding.GetBytes(strStringa)), System.Text.Encoding.Default)
 
     End Function
 
